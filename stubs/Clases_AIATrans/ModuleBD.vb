@@ -1,0 +1,11 @@
+' Stand-in for the maker's Clases_AIATrans library: the connection strings that OblaVel's ModBD
+' hands it.
+Public Module ModuleBD
+    Public CONEXIONSQL As String
+    Public CONEXIONSQLSALVIV As String
+    Public CONEXIONSQLDATA As String
+    Public CONEXIONSQLDATAX As String
+    Public CONEXIONSQLSOFTCON As String
+    Public CONEXIONSQLHORAS As String
+    Public CONEXIONTBAI As String
+End Module
