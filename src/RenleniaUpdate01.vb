@@ -217,9 +217,6 @@ Public Class RenleniaUpdate01
     Private Sub Habilitar_Botones()
         Button1.Enabled = True
         TextBox1.Enabled = True
-        CheckBox1.Enabled = True
-        CheckBox2.Enabled = True
-        CheckBox3.Enabled = True
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
