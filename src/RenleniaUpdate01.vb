@@ -557,11 +557,11 @@ salta:
                     End If
                 End If
                 If Modulo = "SOFTTRAN" Or Modulo = "SOFTGES" Then
-                    If Not Directory.Exists(Unidades & Modulo & "\RENLENIATBAI") Then
-                        MkDir(Unidades & Modulo & "\RENLENIATBAI")
+                    If Not Directory.Exists(Unidades & DIRECTORIO_MODULO & "\RENLENIATBAI") Then
+                        MkDir(Unidades & DIRECTORIO_MODULO & "\RENLENIATBAI")
                     End If
-                    If Not Directory.Exists(Unidades & Modulo & "\Doc_Crystal") Then
-                        MkDir(Unidades & Modulo & "\Doc_Crystal")
+                    If Not Directory.Exists(Unidades & DIRECTORIO_MODULO & "\Doc_Crystal") Then
+                        MkDir(Unidades & DIRECTORIO_MODULO & "\Doc_Crystal")
                     End If
                 End If
                 For I = 1 To LIMITE_ARCHIVOS
@@ -615,10 +615,10 @@ salta:
                     Dim Cod_Fab As String
                     Dim Arch_Ver As String
                     Cod_Fab = LeeINI(".\Soft95.ini", "Soft95", "Codigo", "XXXXX")
-                    Arch_Ver = Dir(Unidades & Modulo & "\Doc_Crystal\*.*", vbNormal)
+                    Arch_Ver = Dir(Unidades & DIRECTORIO_MODULO & "\Doc_Crystal\*.*", vbNormal)
                     While Arch_Ver <> ""
                         If Not (Arch_Ver Like "*" & Cod_Fab & "*") Then
-                            Kill(Unidades & Modulo & "\Doc_Crystal\" & Arch_Ver)
+                            Kill(Unidades & DIRECTORIO_MODULO & "\Doc_Crystal\" & Arch_Ver)
                         End If
                         Arch_Ver = Dir()
                     End While
