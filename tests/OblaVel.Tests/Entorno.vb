@@ -32,7 +32,7 @@ Public MustInherit Class Entorno
         Directory.CreateDirectory(Carpeta)
         If Servidor Then File.WriteAllText(Carpeta & "/SOFTBD.INI", "[FGestor]" & vbCrLf & "Servidor=127.0.0.1" & vbCrLf & "DSN=ERP")
         For Each Fichero In Ficheros
-            File.WriteAllText(Carpeta & "/" & Split(Fichero, "=")(0), Split(Fichero, "=")(1))
+            File.WriteAllText(Carpeta & "/" & Split(Fichero, "=", 2)(0), Split(Fichero, "=", 2)(1))
         Next
     End Sub
 

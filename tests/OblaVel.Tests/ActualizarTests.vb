@@ -1,0 +1,38 @@
+Imports System.Reflection
+
+' The update of a module (job 6) and its report (job 7), run behind the key check, against the
+' sample update root that the FTP stand-in serves.
+Public Class ActualizarTests
+    Inherits Entorno
+
+    <Fact>
+    Public Sub Actualizar_installs_SoftTran_backs_up_runs_AIASYNC_and_sends_the_log()
+        Crear_Modulo("/Softtran", True, "SOFTTRAN.EXE=old", "Soft95.ini=[Soft95]" & vbCrLf & "Codigo=FAB7")
+        Datos_ERP("FBascli VALUES ('0000', 'Transportes Sur, S.A.')")
+        Dim Api = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Api_Renlenia.log")
+        File.Delete(Api)
+        For Each Informe In Directory.GetFiles(Raiz_Ftp & "SOFTTRAN/Log", "*.log")
+            File.Delete(Informe)
+        Next
+        Abrir_Formulario()
+
+        GetType(RenleniaUpdate01).GetMethod("Actualizar", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Formulario, {"1"})
+
+        Assert.Equal(File.ReadAllText(Raiz_Ftp & "SOFTTRAN/SOFTTRAN.EXE"), File.ReadAllText("/Softtran/SOFTTRAN.EXE"))
+        Assert.Equal("old", File.ReadAllText(Directory.GetFiles("/Renlenia_Bak", "SOFTTRAN_*.EXE").Single()))
+        Assert.Matches("^SOFTTRAN_\d{17}\.EXE$", Path.GetFileName(Directory.GetFiles("/Renlenia_Bak", "SOFTTRAN_*").Single()))
+        For Each Instalado In {"Softtran_Datos.dll", "RenleniaTBai.dll", "RENLENIATBAI/RenleniaTBai_Firma.dll", "Doc_Crystal/Factura_FAB7.rpt"}
+            Assert.True(File.Exists("/Softtran/" & Instalado), Instalado)
+        Next
+        Assert.False(File.Exists("/Softtran/Doc_Crystal/Albaran_OTRO.rpt"))
+        Assert.Equal("AIASYNC.EXE AUTO", File.ReadAllText("/Softtran/ErpTool.log").Trim())
+        Dim Traza = File.ReadAllLines(Directory.GetFiles("/Softseg/Renlenia_Update/Softtran/Log").Single())
+        Assert.EndsWith("Proceso de actualización finalizado satisfactoriamente.", Traza(Traza.Length - 2))
+        Dim Enviado = Directory.GetFiles(Raiz_Ftp & "SOFTTRAN/Log", "*.log").Single()
+        Assert.Matches("^\d{14}_Transportes Sur_ S_A__OK\.log$", Path.GetFileName(Enviado))
+        Assert.Equal(File.ReadAllText(Enviado), String.Join(vbCrLf, Traza) & vbCrLf)
+        Dim Mensajes = File.ReadAllText(Api)
+        Assert.Contains("Actualizando módulo SOFTTRAN", Mensajes)
+        Assert.Contains("finalizado satisfactoriamente: SOFTTRAN", Mensajes)
+    End Sub
+End Class
