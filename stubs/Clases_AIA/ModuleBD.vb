@@ -1,5 +1,5 @@
-' Stand-in for the maker's Clases_AIA library: the connection strings that OblaVel's ModBD
-' hands it.
+' Stand-in for the maker's Clases_AIA and Clases_AIATrans libraries (built into both): the
+' connection strings that OblaVel's ModBD hands them.
 Public Module ModuleBD
     Public CONEXIONSQL As String
     Public CONEXIONSQLSALVIV As String

@@ -7,7 +7,10 @@ Public Class ActualizarTests
 
     <Fact>
     Public Sub Actualizar_installs_SoftTran_backs_up_runs_AIASYNC_and_sends_the_log()
-        Crear_Modulo("/Softtran", True, "SOFTTRAN.EXE=old", "Soft95.ini=[Soft95]" & vbCrLf & "Codigo=FAB7")
+        Crear_Modulo("/Softtran", True, "SOFTTRAN.EXE=old", "Soft95.ini=[Soft95]" & vbCrLf & "Codigo=FAB7",
+                     "SOFTTRAN_240101.exe=old version", "SOFTTRAN_991231.exe=recent version")
+        Crear_Modulo("/Renlenia_Bak", False, "SOFTTRAN_20240101000000000.exe=old backup", "SOFTTRAN_20991231000000000.exe=recent backup")
+        File.SetLastAccessTime("/Renlenia_Bak/SOFTTRAN_20240101000000000.exe", Now.AddMonths(-7))
         Datos_ERP("FBascli VALUES ('0000', 'Transportes Sur, S.A.')")
         Dim Api = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Api_Renlenia.log")
         File.Delete(Api)
@@ -19,12 +22,17 @@ Public Class ActualizarTests
         GetType(RenleniaUpdate01).GetMethod("Actualizar", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Formulario, {"1"})
 
         Assert.Equal(File.ReadAllText(Raiz_Ftp & "SOFTTRAN/SOFTTRAN.EXE"), File.ReadAllText("/Softtran/SOFTTRAN.EXE"))
-        Assert.Equal("old", File.ReadAllText(Directory.GetFiles("/Renlenia_Bak", "SOFTTRAN_*.EXE").Single()))
-        Assert.Matches("^SOFTTRAN_\d{17}\.EXE$", Path.GetFileName(Directory.GetFiles("/Renlenia_Bak", "SOFTTRAN_*").Single()))
+        Dim Copia = Directory.GetFiles("/Renlenia_Bak").Single(Function(Fichero) Fichero.EndsWith(".EXE"))
+        Assert.Matches("^SOFTTRAN_\d{17}\.EXE$", Path.GetFileName(Copia))
+        Assert.Equal("old", File.ReadAllText(Copia))
         For Each Instalado In {"Softtran_Datos.dll", "RenleniaTBai.dll", "RENLENIATBAI/RenleniaTBai_Firma.dll", "Doc_Crystal/Factura_FAB7.rpt"}
             Assert.True(File.Exists("/Softtran/" & Instalado), Instalado)
         Next
         Assert.False(File.Exists("/Softtran/Doc_Crystal/Albaran_OTRO.rpt"))
+        Assert.False(File.Exists("/Softtran/SOFTTRAN_240101.exe"))
+        Assert.True(File.Exists("/Softtran/SOFTTRAN_991231.exe"))
+        Assert.False(File.Exists("/Renlenia_Bak/SOFTTRAN_20240101000000000.exe"))
+        Assert.True(File.Exists("/Renlenia_Bak/SOFTTRAN_20991231000000000.exe"))
         Assert.Equal("AIASYNC.EXE AUTO", File.ReadAllText("/Softtran/ErpTool.log").Trim())
         Dim Traza = File.ReadAllLines(Directory.GetFiles("/Softseg/Renlenia_Update/Softtran/Log").Single())
         Assert.EndsWith("Proceso de actualización finalizado satisfactoriamente.", Traza(Traza.Length - 2))
