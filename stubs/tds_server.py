@@ -4,7 +4,8 @@
 Speaks enough TDS 7.4 on 127.0.0.1 port 1433 for System.Data.SqlClient: the prelogin (no
 encryption), any login, and SQL batches. Each connection gets a SQLite database built from
 the .sql script named on the command line, built anew whenever the script changes; each
-batch runs on it and is answered with its result set (column names, text values, NULL) or with its error.
+batch runs on it and is answered with its result set (column names, text values, NULL) or
+with its error.
 Usage: tds_server.py SCRIPT.sql
 """
 import socketserver
