@@ -273,6 +273,10 @@ Public Class RenleniaUpdate01
         On Error Resume Next
         Resultado_Proceso = "NOOK"
         Kill("C:\Softseg\Renlenia_Update\" & Modulo & "\*.*")
+        Kill("C:\Softseg\Renlenia_Update\" & Modulo & "\Doc_Crystal\*.*")
+        Kill("C:\Softseg\Renlenia_Update\" & Modulo & "\x64\*.*")
+        Kill("C:\Softseg\Renlenia_Update\" & Modulo & "\x86\*.*")
+        Kill("C:\Softseg\Renlenia_Update\" & Modulo & "\RenleniaTBai\*.*")
         On Error GoTo ERR_ACTUALIZAR
         Unidad_Programa = ""
         Nombre_Informe = "C:\Softseg\Renlenia_Update\" & Modulo & "\Log\" & Format(Now, "yyyyMMddHHmmss") & ".log"
@@ -755,7 +759,7 @@ ERR_ACTUALIZAR:
         Archivo_nombre_cliente = Replace(Archivo_nombre_cliente, "/", "")
         Archivo_nombre_cliente = Replace(Archivo_nombre_cliente, ".", "_")
         Archivo_nombre_cliente = Replace(Archivo_nombre_cliente, ",", "_")
-        UpLoad(Nombre_Informe, Nombre_Ftp & "Renlenia_Update/" & Modulo & "/Log/" & Format(Now, "yyyyMMddhhmmss") & "_" & Archivo_nombre_cliente & "_" & Resultado_Proceso & ".log")
+        UpLoad(Nombre_Informe, Nombre_Ftp & "Renlenia_Update/" & Modulo & "/Log/" & Format(Now, "yyyyMMddHHmmss") & "_" & Archivo_nombre_cliente & "_" & Resultado_Proceso & ".log")
     End Sub
 
     Private Sub UpLoad(ByVal Archivo_Origen As String, ByVal Archivo_Destino As String)
@@ -813,13 +817,14 @@ ERR_ACTUALIZAR:
             End Using
         Catch ex As Exception
             DownLoad = False
+            If File.Exists(Archivo_Destino) Then File.Delete(Archivo_Destino)
             Grabar_Traza("Error al descargar: " & ex.Message & " (" & Archivo_Origen & " a " & Archivo_Destino & ")")
             Dim Log_Error As New FError_Clase
             Log_Error.Enviar_Datos_Api_Renlenia_Detalle("ACTUALIZACION", "Error al descargar: " & ex.Message & " (" & Archivo_Origen & " a " & Archivo_Destino & ")", "OblaVel")
         End Try
         request = Nothing
 
-        Tamano_Parcial = Tamano_Parcial + FileLen(Archivo_Destino)
+        If DownLoad Then Tamano_Parcial = Tamano_Parcial + FileLen(Archivo_Destino)
         If Tamano_Parcial < Barra.Maximum Then Barra.Value = CInt(Tamano_Parcial)
         lblMegas.Text = Format(Tamano_Parcial / 1024 / 1024, "#,##0") & " Mb de " & Format(Tamano_Total / 1024 / 1024, "#,##0") & " Mb"
 

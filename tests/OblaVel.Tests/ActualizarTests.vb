@@ -18,8 +18,10 @@ Public Class ActualizarTests
             File.Delete(Informe)
         Next
         Abrir_Formulario()
+        ' Left in the staging area by an earlier update.
+        File.WriteAllText("/Softseg/Renlenia_Update/Softtran/Doc_Crystal/Factura_FAB7.rpt", "stale")
 
-        GetType(RenleniaUpdate01).GetMethod("Actualizar", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Formulario, {"1"})
+        Metodo("Actualizar").Invoke(Formulario, {"1"})
 
         Assert.Equal(File.ReadAllText(Raiz_Ftp & "SOFTTRAN/SOFTTRAN.EXE"), File.ReadAllText("/Softtran/SOFTTRAN.EXE"))
         Dim Copia = Directory.GetFiles("/Renlenia_Bak").Single(Function(Fichero) Fichero.EndsWith(".EXE"))
@@ -28,6 +30,7 @@ Public Class ActualizarTests
         For Each Instalado In {"Softtran_Datos.dll", "RenleniaTBai.dll", "RENLENIATBAI/RenleniaTBai_Firma.dll", "Doc_Crystal/Factura_FAB7.rpt"}
             Assert.True(File.Exists("/Softtran/" & Instalado), Instalado)
         Next
+        Assert.Equal(File.ReadAllText(Raiz_Ftp & "SOFTTRAN/DOC_CRYSTAL/Factura_FAB7.rpt"), File.ReadAllText("/Softtran/Doc_Crystal/Factura_FAB7.rpt"))
         Assert.False(File.Exists("/Softtran/Doc_Crystal/Albaran_OTRO.rpt"))
         Assert.False(File.Exists("/Softtran/SOFTTRAN_240101.exe"))
         Assert.True(File.Exists("/Softtran/SOFTTRAN_991231.exe"))
@@ -43,4 +46,34 @@ Public Class ActualizarTests
         Assert.Contains("Actualizando módulo SOFTTRAN", Mensajes)
         Assert.Contains("finalizado satisfactoriamente: SOFTTRAN", Mensajes)
     End Sub
+
+    <Fact>
+    Public Sub Actualizar_installs_SoftGes_in_Almacen_and_drops_its_reports_of_other_makers()
+        Crear_Modulo("/Almacen", False, "SOFTGES.EXE=old", "Soft95.ini=[Soft95]" & vbCrLf & "Codigo=FAB7")
+        Directory.CreateDirectory("/Almacen/RenleniaTBai")
+        Abrir_Formulario()
+
+        Metodo("Actualizar").Invoke(Formulario, {"2"})
+
+        Assert.Equal(File.ReadAllText(Raiz_Ftp & "SOFTGES/SOFTGES.EXE"), File.ReadAllText("/Almacen/SOFTGES.EXE"))
+        For Each Instalado In {"Softges_Datos.dll", "x64/Softges_X64.dll", "x86/Softges_X86.dll", "RenleniaTBai/RenleniaTBai_Firma.dll", "Doc_Crystal/Factura_FAB7.rpt"}
+            Assert.True(File.Exists("/Almacen/" & Instalado), Instalado)
+        Next
+        Assert.False(File.Exists("/Almacen/Doc_Crystal/Albaran_OTRO.rpt"))
+        Assert.Equal("AIASYNC.EXE AUTO", File.ReadAllText("/Almacen/ErpTool.log").Trim())
+    End Sub
+
+    <Fact>
+    Public Sub DownLoad_of_a_file_missing_on_the_server_fails_and_leaves_no_file()
+        Abrir_Formulario()
+        GetType(RenleniaUpdate01).GetField("Nombre_Informe", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Formulario, "C:\Softseg\Renlenia_Update\SOFTTRAN\Log\Traza.log")
+        Dim Destino = "C:\Softseg\Renlenia_Update\SOFTTRAN\NOEXISTE.EXE"
+
+        Assert.False(Metodo("DownLoad").Invoke(Formulario, {"ftp://ftp.updates.example/httpdocs/Renlenia_Update/SOFTTRAN/NOEXISTE.EXE", Destino}))
+        Assert.False(File.Exists(Destino))
+    End Sub
+
+    Private Shared Function Metodo(Nombre As String) As MethodInfo
+        Return GetType(RenleniaUpdate01).GetMethod(Nombre, BindingFlags.NonPublic Or BindingFlags.Instance)
+    End Function
 End Class
