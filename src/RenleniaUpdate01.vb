@@ -130,6 +130,7 @@ Public Class RenleniaUpdate01
             Dim Sr As New StreamReader(requestDir.GetResponse.GetResponseStream)
             'Debemos leer el contenido del directorio para convertirlo en cadena 
             Dim Listar As String = Sr.ReadToEnd()
+            Sr.Close()
             requestDir = Nothing
             If Trim(Validar(Listar)) <> "" Then
                 FecPeq = Mid(Listar, 58, 100)
@@ -303,6 +304,7 @@ Public Class RenleniaUpdate01
         requestDir.Method = WebRequestMethods.Ftp.ListDirectoryDetails
         Dim Sr As New StreamReader(requestDir.GetResponse.GetResponseStream)
         Dim Listar As String = Sr.ReadToEnd()
+        Sr.Close()
         requestDir = Nothing
         If Trim(Validar(Listar)) <> "" Then       'Si retorna cadena vacía, es que no hay fichero Bat.
             Tabla = Split(Listar, vbCrLf)
@@ -328,6 +330,7 @@ Public Class RenleniaUpdate01
             requestDir2.Method = WebRequestMethods.Ftp.ListDirectoryDetails
             Dim Sr2 As New StreamReader(requestDir2.GetResponse.GetResponseStream)
             Dim Listar2 As String = Sr2.ReadToEnd()
+            Sr2.Close()
             requestDir2 = Nothing
             If Trim(Validar(Listar2)) <> "" Then       'Si retorna cadena vacía, es que no hay fichero Bat.
                 Tabla = Split(Listar2, vbCrLf)
@@ -357,6 +360,7 @@ Public Class RenleniaUpdate01
             requestDir_X64.Method = WebRequestMethods.Ftp.ListDirectoryDetails
             Dim Sr_X64 As New StreamReader(requestDir_X64.GetResponse.GetResponseStream)
             Dim Listar_X64 As String = Sr_X64.ReadToEnd()
+            Sr_X64.Close()
             requestDir_X64 = Nothing
             If Trim(Validar(Listar_X64)) <> "" Then       'Si retorna cadena vacía, es que no hay fichero Bat.
                 Tabla = Split(Listar_X64, vbCrLf)
@@ -384,6 +388,7 @@ Public Class RenleniaUpdate01
             requestDir_X86.Method = WebRequestMethods.Ftp.ListDirectoryDetails
             Dim Sr_X86 As New StreamReader(requestDir_X86.GetResponse.GetResponseStream)
             Dim Listar_X86 As String = Sr_X86.ReadToEnd()
+            Sr_X86.Close()
             requestDir_X86 = Nothing
             If Trim(Validar(Listar_X86)) <> "" Then       'Si retorna cadena vacía, es que no hay fichero Bat.
                 Tabla = Split(Listar_X86, vbCrLf)
@@ -414,6 +419,7 @@ Public Class RenleniaUpdate01
             requestDirAi.Method = WebRequestMethods.Ftp.ListDirectoryDetails
             Dim SrAi As New StreamReader(requestDirAi.GetResponse.GetResponseStream)
             Dim ListarAi As String = SrAi.ReadToEnd()
+            SrAi.Close()
             requestDirAi = Nothing
             If Trim(Validar(ListarAi)) <> "" Then       'Si retorna cadena vacía, es que no hay fichero Bat.
                 Tabla = Split(ListarAi, vbCrLf)
@@ -441,6 +447,7 @@ Public Class RenleniaUpdate01
             requestDirAi_2.Method = WebRequestMethods.Ftp.ListDirectoryDetails
             Dim SrAi_2 As New StreamReader(requestDirAi_2.GetResponse.GetResponseStream)
             Dim ListarAi_2 As String = SrAi_2.ReadToEnd()
+            SrAi_2.Close()
             requestDirAi_2 = Nothing
             If Trim(Validar(ListarAi_2)) <> "" Then       'Si retorna cadena vacía, es que no hay fichero Bat.
                 Tabla = Split(ListarAi_2, vbCrLf)
