@@ -748,10 +748,8 @@ ERR_ACTUALIZAR:
     End Sub
 
     Private Sub Grabar_Traza(Texto As String)
-        Dim CelHi As String
         Dim LogLine As String
-        CelHi = Nombre_Informe
-        FileOpen(69, CelHi, OpenMode.Append)
+        FileOpen(69, Nombre_Informe, OpenMode.Append)
         LogLine = Mid(Environment.UserName & Space(20), 1, 10) & " " & Format(Now, "dd/MM/yyyy HH:mm:ss") & " " & Texto
         PrintLine(69, LogLine)
         FileClose(69)
