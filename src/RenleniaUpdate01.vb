@@ -30,7 +30,7 @@ Public Class RenleniaUpdate01
     Dim Retorno As Long
     Dim Nombre_Cliente As String
 
-    Private Sub Subir01_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub RenleniaUpdate01_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Leyenda.Text = ""
         ListBox1.Items.Clear()
         ComboBox1.Items.Clear()
