@@ -5,7 +5,6 @@ Imports System.ComponentModel
 Imports System.Data.OleDb
 Imports Clases_AIA
 Imports System.Data.SqlClient
-Imports System.Object
 
 Public Class RenleniaUpdate01
     Public ftpUser As String
@@ -72,10 +71,8 @@ Public Class RenleniaUpdate01
         Me.Show()
         Dim OS As String
         Dim NodoUnidades As String
-        Dim FSO As String
         Dim Unid As String
-        For Each FSO In System.IO.Directory.GetLogicalDrives()
-            Unid = FSO
+        For Each Unid In System.IO.Directory.GetLogicalDrives()
             Leyenda.Text = "Explorando unidad " & Unid
             NodoUnidades = ""
             ListBox1.Items.Add(Unid)
@@ -529,8 +526,7 @@ salta:
         Leyenda.Text = Modulo & " - Accediendo a las unidades ..."
         DoEvents()
 
-        For Each FSO As String In System.IO.Directory.GetLogicalDrives()
-            Dim Unidades As String = FSO
+        For Each Unidades As String In System.IO.Directory.GetLogicalDrives()
             If Trim(ComboBox1.Text) <> "" Then
                 If Trim(UCase(Unidades)) <> Trim(UCase(ComboBox1.Text)) Then Continue For
             End If
