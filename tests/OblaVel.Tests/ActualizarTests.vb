@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-' The update of a module (job 6) and its report (job 7), run behind the key check, against the
+' The update of a module and its report, run behind the key check, against the
 ' sample update root that the FTP stand-in serves.
 Public Class ActualizarTests
     Inherits Entorno

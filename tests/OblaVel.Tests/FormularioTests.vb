@@ -1,5 +1,4 @@
-' The form's Load: staging folders (job 1), last update date (job 2), drive scan (job 3) and
-' the client's name (job 4).
+' The form's Load: staging folders, last update date, drive scan and the client's name.
 Public Class FormularioTests
     Inherits Entorno
 

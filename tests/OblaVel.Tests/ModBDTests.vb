@@ -1,4 +1,4 @@
-' ModBD's connection strings (job 8): each built from its INI file, read as Windows reads it,
+' ModBD's connection strings: each built from its INI file, read as Windows reads it,
 ' and handed to Clases_AIA and Clases_AIATrans.
 Public Class ModBDTests
     Private Shared ReadOnly Raiz As String = Path.Combine(Path.GetTempPath(), "oblavel_ini")
